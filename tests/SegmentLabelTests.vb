@@ -8,7 +8,7 @@ Public Class SegmentLabelTests
 	Private Shared ReadOnly Segments As Point() = {New Point(10, 3), New Point(3, 10), New Point(17, 10), New Point(10, 17), New Point(3, 24), New Point(17, 24), New Point(10, 31)}
 
 	' Paints the control as a form would, into a bitmap of its size.
-	Friend Shared Function Render(ByVal l As SegmentLabel) As Bitmap
+	Private Shared Function Render(ByVal l As SegmentLabel) As Bitmap
 		Dim b As New Bitmap(l.Width, l.Height)
 		l.DrawToBitmap(b, New Rectangle(0, 0, l.Width, l.Height))
 		Return b
