@@ -133,6 +133,7 @@ Public Class SegmentValue
                         MyBase.Text = Format(o, m_sMask)
                     End If
                 Case TypeCode.Object
+                    o = m_oValue
                     MyBase.Text = Format(o, m_sMask)
                 Case TypeCode.Single
                     o = CSng(m_oValue)

@@ -36,6 +36,17 @@ Public Class SegmentValueTests
 		v.Value = 5
 		v.Value = "abc"
 		Assert.Equal("Err", v.Text)
+		' Any other value, such as a TimeSpan, goes to Format with the mask (Mono's Format cannot
+		' format it, so there it shows "Err"), and is not dropped as a blank.
+		v = New SegmentValue()
+		v.Mask = "c"
+		v.Value = New TimeSpan(1, 2, 3)
+		Dim sExpected As String = "Err"
+		Try
+			sExpected = Format(v.Value, v.Mask)
+		Catch ex As InvalidCastException
+		End Try
+		Assert.Equal(sExpected, v.Text)
 	End Sub
 
 	<Fact>
