@@ -18,7 +18,9 @@ Partial Class SegmentLabel : Inherits System.Windows.Forms.UserControl
 	'It can be modified using the Component Designer.  
 	'Do not modify it using the code editor.
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.components = New System.ComponentModel.Container
 		Me.Timer1 = New System.Timers.Timer
+		Me.components.Add(Me.Timer1)
 		CType(Me.Timer1, System.ComponentModel.ISupportInitialize).BeginInit()
 		'
 		'Timer1

@@ -305,7 +305,7 @@ Public Class SegmentLabel
 	End Sub
 
 	Private Sub DrawSegment(ByRef g As Graphics, ByVal colControl As Color, ByVal xBase As Integer, ByVal yBase As Integer, ByVal wBase As Integer, ByVal hBase As Integer)
-		Dim p(5) As Point, pen As Pen = New Pen(colControl)
+		Dim p(5) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 		' A segment taller than it is wide is a vertical hexagon pointed at top and bottom.
 		' Otherwise it is horizontal and pointed at the left and right ends.
 		If (hBase >= wBase) Then
@@ -324,11 +324,13 @@ Public Class SegmentLabel
 			p(5) = New Point(xBase + CInt(hBase / 2), yBase + hBase)
 		End If
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 	End Sub
 
 	Private Sub DrawColon(ByRef g As Graphics, ByVal colControl As Color, ByVal xBase As Integer, ByVal yBase As Integer, ByVal wBase As Integer, ByVal hBase As Integer)
-		Dim p(3) As Point, pen As Pen = New Pen(colControl)
+		Dim p(3) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 
 		' CInt rounds halves to even. For height 12 the two dots sit 6 and 18 pixels down, shifted
 		' 3 pixels right.
@@ -339,18 +341,20 @@ Public Class SegmentLabel
 		p(2) = New Point(xBase + wBase, yBase + wBase - CInt(wBase / 2))
 		p(3) = New Point(xBase + CInt(wBase / 2), yBase + wBase)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
 		yBase = yBase + 2 * CInt(hBase / 2)
 		p(0) = New Point(xBase, yBase + CInt(wBase / 2))
 		p(1) = New Point(xBase + CInt(wBase / 2), yBase)
 		p(2) = New Point(xBase + wBase, yBase + wBase - CInt(wBase / 2))
 		p(3) = New Point(xBase + CInt(wBase / 2), yBase + wBase)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 	End Sub
 
 	Private Sub DrawPlus(ByRef g As Graphics, ByVal colControl As Color, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
-		Dim p(3) As Point, pen As Pen = New Pen(colControl)
+		Dim p(3) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 		' An odd length is made even so that the vertical bar, offset by half of it, crosses the
 		' horizontal bar at its centre.
 		If (CInt(h / 2) <> h / 2) Then h = h - 1
@@ -360,7 +364,7 @@ Public Class SegmentLabel
 		p(2) = New Point(x + h + CInt(w / 2), y + w)
 		p(3) = New Point(x + CInt(w / 2), y + w)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
 		x = x + CInt(h / 2)
 		y = y - CInt(h / 2)
 		p(0) = New Point(x, y + CInt(w / 2))
@@ -368,11 +372,13 @@ Public Class SegmentLabel
 		p(2) = New Point(x + w, y + h + CInt(w / 2))
 		p(3) = New Point(x, y + h + CInt(w / 2))
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 	End Sub
 
 	Private Sub DrawMinus(ByRef g As Graphics, ByVal colControl As Color, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
-		Dim p(5) As Point, pen As Pen = New Pen(colControl)
+		Dim p(5) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 		' The repeated points turn this hexagon into a plain rectangle of length h and thickness
 		' w, about level with the middle segment.
 		y = y + h - CInt(w / 2)
@@ -383,11 +389,13 @@ Public Class SegmentLabel
 		p(4) = New Point(x + h + CInt(w / 2), y + w)
 		p(5) = New Point(x + CInt(w / 2), y + w)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 	End Sub
 
 	Private Sub DrawHighComma(ByRef g As Graphics, ByVal colControl As Color, ByVal xBase As Integer, ByVal yBase As Integer, ByVal wBase As Integer, ByVal hBase As Integer)
-		Dim p(3) As Point, pen As Pen = New Pen(colControl)
+		Dim p(3) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 
 		xBase = xBase - wBase
 		' The Double result is rounded into the Integer. For example 12 * 1.9 + 4 = 26.8 becomes
@@ -398,12 +406,14 @@ Public Class SegmentLabel
 		p(2) = New Point(xBase + wBase, yBase + wBase - CInt(wBase / 2))
 		p(3) = New Point(xBase + CInt(wBase / 2), yBase + wBase)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 
 	End Sub
 
 	Private Sub DrawLowComma(ByRef g As Graphics, ByVal colControl As Color, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
-		Dim p(3) As Point, pen As Pen = New Pen(colControl)
+		Dim p(3) As Point, pen As Pen = New Pen(colControl), brush As Brush = pen.Brush
 		x = x - w
 		y = y + h * 1.9 + 4
 		p(0) = New Point(x, y + CInt(w / 2))
@@ -412,7 +422,9 @@ Public Class SegmentLabel
 		' Unlike the dot, the last point sits at the left edge, which gives the mark a tail.
 		p(3) = New Point(x, y + w)
 		g.DrawPolygon(pen, p)
-		g.FillPolygon(pen.Brush, p)
+		g.FillPolygon(brush, p)
+		brush.Dispose()
+		pen.Dispose()
 	End Sub
 
 	#End Region

@@ -111,8 +111,8 @@ Public Class SegmentLabelTests
 
 	<Fact>
 	Public Sub BlinkingAlternatesTheLitAndUnlitColours()
+		Dim l As New SegmentLabel()
 		Using f As New Form()
-			Dim l As New SegmentLabel()
 			l.Text = "8"
 			l.BlinkInterval = 50
 			f.Controls.Add(l)
@@ -121,6 +121,8 @@ Public Class SegmentLabelTests
 			WaitForTop(l, Color.LightGray)
 			WaitForTop(l, Color.Yellow)
 		End Using
+		' Disposing the form disposes the label, which stops its timer.
+		Assert.False(l.BlinkEnabled)
 	End Sub
 
 	' Pumps the message loop until the top segment is drawn in the colour, for at most 10 seconds.
