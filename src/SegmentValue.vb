@@ -63,7 +63,7 @@ Public Class SegmentValue
     Private Sub CalculateTextValueAndInvalidate()
         ' The type code is inferred only while it is Empty, so the first non-null Value fixes it;
         ' later values of another type are converted to that type, not re-inferred.
-        If m_tcValueTypeCode = 0 And m_oValue IsNot Nothing Then
+        If m_tcValueTypeCode = TypeCode.Empty And m_oValue IsNot Nothing Then
             m_tcValueTypeCode = System.Type.GetTypeCode(m_oValue.GetType())
         End If
         Dim o As Object
