@@ -133,8 +133,7 @@ Public Class SegmentValue
                         MyBase.Text = Format(o, m_sMask)
                     End If
                 Case TypeCode.Object
-                    o = m_oValue
-                    MyBase.Text = Format(o, m_sMask)
+                    MyBase.Text = Format(m_oValue, m_sMask)
                 Case TypeCode.Single
                     o = CSng(m_oValue)
                     If ((Mid(m_sMask, 1, 1) = "+") And o < 0) Then
